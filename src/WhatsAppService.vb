@@ -174,7 +174,7 @@ Public Class WhatsAppService
         phone As String, message As String) As Task(Of Boolean)
 
         Try
-            Dim url As String = $"https://api.ultramsg.com/{instanceId}/messages/chat"
+            Dim url As String = $"{DatabaseHelper.GetSetting("WA_API_URL", "https://api.ultramsg.com")}/{instanceId}/messages/chat"
             Dim content As New FormUrlEncodedContent(New Dictionary(Of String, String) From {
             {"token", token},
             {"to", phone},

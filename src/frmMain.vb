@@ -29,6 +29,7 @@ Public Class frmMain
         AddNavButton("💰 Daily Accounts", Sub() ShowScreen(New UC_DailyAccounts()))
         AddNavButton("⚖️ Edit Weighment", Sub() ShowDialogForm(New frmEditWeighment()))
         AddNavButton("🔒 Payment Lock", Sub() ShowDialogForm(New frmPaymentLock()))
+        AddNavButton("⚙️ Settings", Sub() ShowScreen(New UC_Settings()))
 
         tmrSync = New Timer With {.Interval = 60000}
         AddHandler tmrSync.Tick, Async Sub(s, ev) Await CloudSyncManager.Instance.SyncPendingRecords()

@@ -13,15 +13,11 @@ Public Module Ui
     Private _uiThread As Thread
 
     ''' <summary>
-    ''' Makes a new data folder with an initialised database and a logged-in admin session, then
-    ''' runs body on the one STA thread that all tests share, as WinForms keeps a single thread's
+    ''' Runs Fresh, then body on the one STA thread that all tests share, as WinForms keeps a single thread's
     ''' message loop for its synchronisation context.
     ''' </summary>
     Public Sub Run(body As Action)
-        Dim folder = Path.Combine(Path.GetTempPath(), "wd_test_" & Guid.NewGuid().ToString("N"))
-        Assert.True(AppPathManager.SavePath(folder).Item1)
-        DatabaseHelper.InitializeDatabase()
-        SessionManager.UserId = 1 : SessionManager.BranchId = 1 : SessionManager.CompanyId = 1
+        Fresh()
         If _uiThread Is Nothing Then
             _uiThread = New Thread(Sub()
                                        For Each work In _queue.GetConsumingEnumerable()
@@ -46,6 +42,31 @@ Public Module Ui
         End Using
         If err IsNot Nothing Then ExceptionDispatchInfo.Capture(err).Throw()
     End Sub
+
+    ''' <summary>A new data folder with an initialised database and a logged-in admin session.</summary>
+    Public Sub Fresh()
+        Dim folder = Path.Combine(Path.GetTempPath(), "wd_test_" & Guid.NewGuid().ToString("N"))
+        Assert.True(AppPathManager.SavePath(folder).Item1)
+        DatabaseHelper.InitializeDatabase()
+        SessionManager.UserId = 1 : SessionManager.BranchId = 1 : SessionManager.CompanyId = 1
+    End Sub
+
+    ''' <summary>
+    ''' Starts the service stub on a free port with an outbox in the data folder, and points the
+    ''' mail, WhatsApp and cloud settings at it. Returns the outbox; stop the listener when done.
+    ''' </summary>
+    Public Function StartStub(ByRef listener As Net.HttpListener) As String
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        Dim outbox = Path.Combine(AppPathManager.DataPath, "outbox")
+        listener = ServiceStub.StubServer.Start(port, outbox)
+        DatabaseHelper.SaveSetting("Email_API_URL", $"http://127.0.0.1:{port}/v3/mail/send")
+        DatabaseHelper.SaveSetting("WA_API_URL", $"http://127.0.0.1:{port}")
+        DatabaseHelper.SaveSetting("Company_CloudURL", $"http://127.0.0.1:{port}/cloud")
+        Return outbox
+    End Function
 
     Public Function Field(Of T)(owner As Object, name As String) As T
         Dim flags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
