@@ -25,6 +25,7 @@ Public Class frmMain
         Controls.Add(pnlNav)
 
         AddNavButton("📊 Dashboard", Sub() ShowScreen(New UC_Dashboard()))
+        AddNavButton("⚖️ Weighment", Sub() ShowScreen(New UC_Weighment()))
         AddNavButton("📑 Reports", Sub() ShowScreen(New UC_Reports()))
         AddNavButton("💰 Daily Accounts", Sub() ShowScreen(New UC_DailyAccounts()))
         AddNavButton("⚖️ Edit Weighment", Sub() ShowDialogForm(New frmEditWeighment()))

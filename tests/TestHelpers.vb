@@ -117,15 +117,14 @@ Public Module Data
                        Optional deduction As Double = 0, Optional rate As Double = 0, Optional charges As Double = 0,
                        Optional mode As String = "CASH", Optional complete As Boolean = True)
         Dim svc = WeighmentService.Instance
-        Dim calc = svc.CalculateWeights(gross, 0, 0, 0)
         Assert.True(svc.SaveFirstWeighment(New Dictionary(Of String, Object) From {
             {"@cid", 1}, {"@bid", SessionManager.BranchId}, {"@sn", slip}, {"@type", "LOAD"}, {"@vid", 0}, {"@veh", "AP01" & slip},
             {"@vtid", 0}, {"@vtype", "Lorry"}, {"@pid", 0}, {"@party", party}, {"@mob", "9876543210"}, {"@spid", 0}, {"@sub", ""},
             {"@mid", 0}, {"@mat", material}, {"@gross", gross}, {"@dt", DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss")},
-            {"@net", calc.NetWeight}, {"@deduct", deduction}, {"@final", calc.FinalWeight}, {"@pmode", mode}, {"@chg", charges},
+            {"@net", 0}, {"@deduct", deduction}, {"@final", 0}, {"@pmode", mode}, {"@chg", charges},
             {"@nobags", 0}, {"@bagwt", 0}}))
         If Not complete Then Return
-        calc = svc.CalculateWeights(gross, tare, deduction, rate)
+        Dim calc = svc.CalculateWeights(gross, tare, deduction, rate)
         Assert.True(svc.UpdateSecondWeighment(slip, SessionManager.BranchId, New Dictionary(Of String, Object) From {
             {"@gross", gross}, {"@tare", tare}, {"@net", calc.NetWeight}, {"@deduct", deduction}, {"@final", calc.FinalWeight},
             {"@rate", rate}, {"@amt", calc.TotalAmount}, {"@gt", DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss")},
