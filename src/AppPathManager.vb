@@ -17,7 +17,7 @@ Public Class AppPathManager
 
     Public Shared ReadOnly Property IsFirstRun As Boolean
         Get
-            Return DataPath = "" OrElse Not Directory.Exists(DataPath)
+            Return DataPath = ""
         End Get
     End Property
 
