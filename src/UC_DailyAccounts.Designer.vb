@@ -651,6 +651,7 @@ Partial Class UC_DailyAccounts
         'dgvExpenses
         '
         Me.dgvExpenses.AllowUserToAddRows = False
+        Me.dgvExpenses.AllowUserToDeleteRows = False
         Me.dgvExpenses.BackgroundColor = System.Drawing.Color.White
         Me.dgvExpenses.BorderStyle = System.Windows.Forms.BorderStyle.None
         DataGridViewCellStyle1.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft

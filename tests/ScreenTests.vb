@@ -64,12 +64,19 @@ Public Class ScreenTests
                    Dim acc As New UC_DailyAccounts()
                    Dim frm = Data.Host(acc)
                    Assert.Equal($"₹{300:N2}", Ui.Field(Of Label)(acc, "lblCashColl").Text)
-                   For Each exp In {("Tea", "40"), ("Diesel", "60")}
+                   For Each exp In {("Tea", "40"), ("Stationery", "25"), ("Diesel", "60")}
                        Ui.Field(Of TextBox)(acc, "txtExpenseDesc").Text = exp.Item1
                        Ui.Field(Of TextBox)(acc, "txtExpenseAmount").Text = exp.Item2
                        Ui.Call(acc, "btnAddExpense_Click")
                    Next
+                   Dim grid = Ui.Field(Of DataGridView)(acc, "dgvExpenses")
+                   grid.Focus()
+                   grid.CurrentCell = grid.Rows(1).Cells(0)
+                   Ui.Key(grid, Keys.Delete)
+                   Assert.Equal({"Tea", "Diesel"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells(0).Value))
+                   Assert.Equal("2 entries", Ui.Field(Of Label)(acc, "lblGridCount").Text)
                    Assert.Equal($"₹{200:N2}", Ui.Field(Of Label)(acc, "lblBalanceAmount").Text)
+                   Assert.Equal($"₹{200:N2}", Ui.Field(Of Label)(acc, "lblHBTotalVal").Text)
 
                    For attempt = 1 To 2
                        Ui.Field(Of TextBox)(acc, "txtHandoverTo").Text = "Suresh"
@@ -79,8 +86,8 @@ Public Class ScreenTests
                    Assert.Equal(1, accounts.Rows.Count)
                    Assert.Equal(500.0, accounts.Rows(0)("total_collected"))
                    Assert.Equal(200.0, accounts.Rows(0)("handover_amount"))
-                   Dim linked = DatabaseHelper.ExecuteQuery("SELECT account_id FROM account_expenses", Nothing)
-                   Assert.Equal(2, linked.Rows.Count)
+                   Dim linked = DatabaseHelper.ExecuteQuery("SELECT account_id, description FROM account_expenses", Nothing)
+                   Assert.Equal({"Tea", "Diesel"}, linked.Rows.Cast(Of DataRow)().Select(Function(r) r("description")))
                    Assert.All(linked.Rows.Cast(Of DataRow)(), Sub(r) Assert.Equal(accounts.Rows(0)("id"), r("account_id")))
                    frm.Close()
                End Sub)

@@ -79,6 +79,12 @@ Public Module Ui
         Return owner.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Public).Invoke(owner, {Nothing, EventArgs.Empty})
     End Function
 
+    ''' <summary>Presses a key on a control, as the keyboard does.</summary>
+    Public Sub Key(ctrl As Control, key As Keys)
+        ctrl.GetType().GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctrl, {New KeyEventArgs(key)})
+        Application.DoEvents()
+    End Sub
+
     ''' <summary>Pumps messages until cond holds or ten seconds pass.</summary>
     Public Function WaitFor(cond As Func(Of Boolean), Optional seconds As Integer = 10) As Boolean
         Dim until = DateTime.Now.AddSeconds(seconds)
