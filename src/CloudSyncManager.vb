@@ -141,7 +141,7 @@ Public Class CloudSyncManager
 
             If httpResponse.IsSuccessStatusCode Then
                 Dim resultData = JsonConvert.DeserializeObject(Of Dictionary(Of String, String))(responseContent)
-                If resultData IsNot Nothing AndAlso resultData("status") = "success" Then
+                If resultData IsNot Nothing AndAlso resultData.ContainsKey("status") AndAlso resultData("status") = "success" Then
                     response.Success = True
                 Else
                     response.Success = False

@@ -40,7 +40,7 @@ Public Class DailyReportService
 
             Dim now = DateTime.Now
             ' The send only starts if this check runs during the exact target minute; a day whose
-            ' minute is missed is not sent by this branch. Only one pending date is held.
+            ' minute is missed is not sent by this branch. Failed days wait as pending dates.
             Dim isTargetTime = (now.Hour = targetHour AndAlso now.Minute = targetMinute)
             ' This text is both the LastSent marker and the @dt value the queries compare with
             ' weigh_date, so weigh_date must hold the same yyyy-MM-dd form to match.
@@ -58,9 +58,10 @@ Public Class DailyReportService
                                      DatabaseHelper.SaveSetting("DailyReport_LastSent", todayStr)
                                      Logger.LogInfo($"Daily report sent for {todayStr}")
                                  Else
-                                     ' A failure, including a day with no completed slips, is
-                                     ' stored as pending and overwrites any older pending date.
-                                     DatabaseHelper.SaveSetting("DailyReport_PendingDate", todayStr)
+                                     ' A failure joins the pending dates, after any older ones
+                                     ' still waiting, so no failed day is lost.
+                                     Dim waiting As String = DatabaseHelper.GetSetting("DailyReport_PendingDate", "")
+                                     If Not waiting.Split(","c).Contains(todayStr) Then DatabaseHelper.SaveSetting("DailyReport_PendingDate", If(waiting = "", todayStr, waiting & "," & todayStr))
                                      Logger.LogWarning($"Daily report failed for {todayStr} — will retry")
                                  End If
                              Catch ex As Exception
@@ -70,17 +71,17 @@ Public Class DailyReportService
             End If
 
             ' ── Pending retry (failed last attempt) ────────
-            Dim pendingDate As String = DatabaseHelper.GetSetting("DailyReport_PendingDate", "")
-            ' The retry runs on every check, not just at the target time, and only once the
-            ' pending date is no longer today, so a failure is first retried on a later day.
+            ' The oldest pending date is retried on every check, not just at the target time, and
+            ' only once it is no longer today, so a failure is first retried on a later day.
+            Dim pendingDate As String = DatabaseHelper.GetSetting("DailyReport_PendingDate", "").Split(","c)(0)
             If Not String.IsNullOrEmpty(pendingDate) AndAlso pendingDate <> todayStr Then
                 Task.Run(Async Function()
                              Try
                                  Dim sent As Boolean = Await SendDailyReportAsync(pendingDate)
                                  If sent Then
-                                     ' The pending date is cleared only on success, so a failing
-                                     ' retry repeats on each check.
-                                     DatabaseHelper.SaveSetting("DailyReport_PendingDate", "")
+                                     ' The date leaves the pending dates only on success, so a
+                                     ' failing retry repeats on each check.
+                                     DatabaseHelper.SaveSetting("DailyReport_PendingDate", String.Join(",", DatabaseHelper.GetSetting("DailyReport_PendingDate", "").Split(","c).Where(Function(d) d <> pendingDate)))
                                      Logger.LogInfo($"Pending daily report sent for {pendingDate}")
                                  End If
                              Catch ex As Exception
@@ -110,35 +111,35 @@ Public Class DailyReportService
 
             ' ── Fetch report data ───────────────────────────
             Dim reportData = GetDailyReportData(reportDate)
-            ' Nothing means no completed slips or a query error; both end as a failed send.
+            ' Nothing means a query error, which ends as a failed send. A day with no completed
+            ' slips has nothing to send, so it counts as done and is not retried.
             If reportData Is Nothing Then Return False
+            If reportData.SummaryRow Is Nothing Then Return True
 
             ' ── Send email ──────────────────────────────────
             Dim subject As String = $"📊 Daily Report — {companyName} — {FormatDate(reportDate)}"
             Dim htmlBody As String = BuildReportHtml(companyName, reportDate, reportData)
 
             Dim apiUrl As String = DatabaseHelper.GetSetting("Email_API_URL", "https://api.sendgrid.com/v3/mail/send")
-            ' Only the HTML body goes through JsonConvert, which adds its own quotes and escaping;
-            ' the other fields sit inside literal quotes as they are.
+            ' Each text goes through JsonConvert, which adds its own quotes and escaping.
             Dim payload = $"{{
                 ""personalizations"": [{{
-                    ""to"": [{{""email"": ""{email}""}}],
-                    ""subject"": ""{subject}""
+                    ""to"": [{{""email"": {JsonConvert.SerializeObject(email)}}}],
+                    ""subject"": {JsonConvert.SerializeObject(subject)}
                 }}],
-                ""from"": {{""email"": ""{senderEmail}"", ""name"": ""{senderName}""}},
+                ""from"": {{""email"": {JsonConvert.SerializeObject(senderEmail)}, ""name"": {JsonConvert.SerializeObject(senderName)}}},
                 ""content"": [{{
                     ""type"": ""text/html"",
                     ""value"": {JsonConvert.SerializeObject(htmlBody)}
                 }}]
             }}"
 
-            ' The client is shared, so headers are cleared before each send; a changed API key
-            ' replaces the old Authorization value instead of adding a second one.
-            _httpClient.DefaultRequestHeaders.Clear()
-            _httpClient.DefaultRequestHeaders.Add("Authorization", $"Bearer {apiKey}")
-
             Dim content = New StringContent(payload, Encoding.UTF8, "application/json")
-            Dim response = Await _httpClient.PostAsync(apiUrl, content)
+            ' The client is shared, so the key goes on this request alone: a target-time send and
+            ' a pending retry running at once each keep their own Authorization value.
+            Dim request As New HttpRequestMessage(HttpMethod.Post, apiUrl) With {.Content = content}
+            request.Headers.Add("Authorization", $"Bearer {apiKey}")
+            Dim response = Await _httpClient.SendAsync(request)
 
             ' Any non-success status counts as a failed send and leads to the pending retry.
             Return response.IsSuccessStatusCode
@@ -180,7 +181,7 @@ Public Class DailyReportService
             ' empty-day guard.
             Dim totalSlips As Integer = 0
             Integer.TryParse(sumTable.Rows(0)("total_slips").ToString(), totalSlips)
-            If totalSlips = 0 Then Return Nothing  ' No data — skip sending
+            If totalSlips = 0 Then Return New DailyReportData() With {.ReportDate = reportDate}  ' No data — skip sending
 
             Return New DailyReportData() With {
                 .SummaryRow = sumTable.Rows(0),
@@ -329,8 +330,8 @@ Public Class DailyReportService
 End Class
 
 ''' <summary>
-''' Query results for one report day; SummaryRow is the single aggregate row, the tables may be
-''' empty.
+''' Query results for one report day; SummaryRow is the single aggregate row, or Nothing for a day
+''' with no completed slips, and the tables may be empty.
 ''' </summary>
 Public Class DailyReportData
     Public Property SummaryRow As DataRow

@@ -109,15 +109,16 @@ Public Class EmailService
                 .attachments = attachments.ToArray()
             }
 
-            ' The key is read on each call, so a changed setting applies from the next send.
-            _httpClient.DefaultRequestHeaders.Authorization = New Headers.AuthenticationHeaderValue("Bearer", apiKey)
-
             Dim json As String = JsonConvert.SerializeObject(emailData)
             Dim content As New StringContent(json, System.Text.Encoding.UTF8, "application/json")
 
+            ' The key is read on each call and set on this request alone, so a changed setting
+            ' applies from the next send and sends running at once on the shared client keep their own.
+            Dim request As New HttpRequestMessage(HttpMethod.Post, apiUrl) With {.Content = content}
+            request.Headers.Authorization = New Headers.AuthenticationHeaderValue("Bearer", apiKey)
             ' Unreachable hosts and timeouts raise exceptions, which the Catch below turns into
             ' False.
-            Dim response = Await _httpClient.PostAsync(apiUrl, content)
+            Dim response = Await _httpClient.SendAsync(request)
 
             If response.IsSuccessStatusCode Then
                 Return True

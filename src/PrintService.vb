@@ -224,8 +224,9 @@ Public Class PrintService
                 Dim w As Double = 595.0, h As Double = 842.0
 
                 Using xgr As PdfSharp.Drawing.XGraphics = PdfSharp.Drawing.XGraphics.FromPdfPage(pdfPage)
-                    Dim xImg As PdfSharp.Drawing.XImage = PdfSharp.Drawing.XImage.FromFile(tempImgPath)
-                    xgr.DrawImage(xImg, 0, 0, w, h)
+                    Using xImg As PdfSharp.Drawing.XImage = PdfSharp.Drawing.XImage.FromFile(tempImgPath)
+                        xgr.DrawImage(xImg, 0, 0, w, h)
+                    End Using
                 End Using
                 pdfDoc.Save(pdfPath)
 
@@ -233,6 +234,7 @@ Public Class PrintService
                 Return pdfPath
             End Using
         Catch ex As Exception
+            Logger.LogError(ex, "PrintService.GeneratePDF")
             Return ""
         End Try
     End Function
@@ -260,6 +262,7 @@ Public Class PrintService
                 Return finalImgPath
             End Using
         Catch ex As Exception
+            Logger.LogError(ex, "PrintService.GenerateSlipImage")
             Return ""
         End Try
     End Function

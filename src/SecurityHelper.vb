@@ -10,12 +10,22 @@ Public Class SecurityHelper
         End Get
     End Property
 
-    Public Function HashPassword(password As String) As String
+    ''' <summary>
+    ''' Each password gets its own random salt and 100,000 rounds of PBKDF2 with SHA-256, stored as
+    ''' "salt$hash", so equal passwords get different hashes. VerifyPassword passes the stored salt.
+    ''' </summary>
+    Public Function HashPassword(password As String, Optional salt As String = Nothing) As String
         If String.IsNullOrEmpty(password) Then Return ""
-        Using hasher As SHA256 = SHA256.Create()
-            Dim bytes As Byte() = Encoding.UTF8.GetBytes(password)
-            Dim hash As Byte() = hasher.ComputeHash(bytes)
-            Dim builder As New StringBuilder()
+        If salt Is Nothing Then
+            Dim saltBytes(15) As Byte
+            Using rng As New RNGCryptoServiceProvider()
+                rng.GetBytes(saltBytes)
+            End Using
+            salt = Convert.ToBase64String(saltBytes)
+        End If
+        Using hasher As New Rfc2898DeriveBytes(password, Convert.FromBase64String(salt), 100000, HashAlgorithmName.SHA256)
+            Dim hash As Byte() = hasher.GetBytes(32)
+            Dim builder As New StringBuilder(salt & "$")
             For Each b As Byte In hash
                 builder.Append(b.ToString("x2"))
             Next
@@ -24,6 +34,11 @@ Public Class SecurityHelper
     End Function
 
     Public Function VerifyPassword(inputPassword As String, hashedPassword As String) As Boolean
-        Return HashPassword(inputPassword) = hashedPassword
+        If hashedPassword.Contains("$") Then Return HashPassword(inputPassword, hashedPassword.Split("$"c)(0)) = hashedPassword
+        ' A hash stored before salting is the plain SHA-256 hex digest, and is still checked as one.
+        If String.IsNullOrEmpty(inputPassword) Then Return hashedPassword = ""
+        Using hasher As SHA256 = SHA256.Create()
+            Return BitConverter.ToString(hasher.ComputeHash(Encoding.UTF8.GetBytes(inputPassword))).Replace("-", "").ToLowerInvariant() = hashedPassword
+        End Using
     End Function
 End Class

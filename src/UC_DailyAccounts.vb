@@ -212,8 +212,9 @@ Public Class UC_DailyAccounts
 
     Private Sub dgvExpenses_KeyDown(sender As Object, e As KeyEventArgs) Handles dgvExpenses.KeyDown
         If e.KeyCode = Keys.Delete AndAlso dgvExpenses.CurrentRow IsNot Nothing Then
-            ' Deletes the row holding the current cell, then recomputes the totals and balance.
-            dtExpenses.Rows.RemoveAt(dgvExpenses.CurrentRow.Index)
+            ' Deletes the table row bound to the current grid row, which differs from the grid
+            ' index once the grid is sorted, then recomputes the totals and balance.
+            dtExpenses.Rows.Remove(CType(dgvExpenses.CurrentRow.DataBoundItem, DataRowView).Row)
             UpdateSummaryAndHandover()
         End If
     End Sub
@@ -325,6 +326,7 @@ Public Class UC_DailyAccounts
         AddHandler tmr.Tick, Sub(s, ev)
                                  ctrl.BackColor = origColor
                                  CType(s, Timer).Stop()
+                                 CType(s, Timer).Dispose()
                              End Sub
         tmr.Start()
     End Sub

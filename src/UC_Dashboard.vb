@@ -512,7 +512,7 @@ Public Class UC_Dashboard
         Dim toDate As String = dtpTo.Value.ToString("yyyy-MM-dd")
         ' Only NULL material names are excluded here; an empty name still forms its own group.
         Return DatabaseHelper.ExecuteQuery(
-            "SELECT material_name AS Material, SUM(final_weight) AS TotalWeight " &
+            "SELECT material_name AS Material, IFNULL(SUM(final_weight),0) AS TotalWeight " &
             "FROM weighments WHERE branch_id=@bid AND weigh_date BETWEEN @df AND @dt " &
             "AND material_name IS NOT NULL GROUP BY material_name ORDER BY TotalWeight DESC LIMIT 5",
             New Dictionary(Of String, Object) From {{"@bid", SessionManager.BranchId}, {"@df", fromDate}, {"@dt", toDate}})
@@ -523,7 +523,7 @@ Public Class UC_Dashboard
         Dim toDate As String = dtpTo.Value.ToString("yyyy-MM-dd")
         ' There is no LIMIT, so every material with revenue in the range can become a pie slice.
         Return DatabaseHelper.ExecuteQuery(
-            "SELECT material_name, SUM(amount) AS total_amount " &
+            "SELECT material_name, IFNULL(SUM(amount),0) AS total_amount " &
             "FROM weighments WHERE branch_id=@bid AND weigh_date BETWEEN @df AND @dt " &
             "AND material_name IS NOT NULL GROUP BY material_name ORDER BY total_amount DESC",
             New Dictionary(Of String, Object) From {{"@bid", SessionManager.BranchId}, {"@df", fromDate}, {"@dt", toDate}})

@@ -315,8 +315,10 @@ Public Class UC_Reports
             Next
             y += 22
 
-            Dim tg, tt, tn, td, tf, tr, tamt, tch As Double
-            tg = 0 : tt = 0 : tn = 0 : td = 0 : tf = 0 : tr = 0 : tamt = 0 : tch = 0
+            ' Static keeps the totals from one page to the next; they start again with the first
+            ' page, so the TOTAL row after the last row sums the whole report.
+            Static tg, tt, tn, td, tf, tr, tamt, tch As Double
+            If rowIdx = 0 Then tg = 0 : tt = 0 : tn = 0 : td = 0 : tf = 0 : tr = 0 : tamt = 0 : tch = 0
 
             While rowIdx < dgvReports.Rows.Count
                 Dim row As DataGridViewRow = dgvReports.Rows(rowIdx)
@@ -330,12 +332,14 @@ Public Class UC_Reports
                         v = row.Cells(i2).Value.ToString()
                         If i2 = 3 Then ' 2nd Wt Date
                             Dim dtTime As DateTime
-                            If DateTime.TryParse(v, dtTime) Then v = dtTime.ToString("dd-MM-yy HH:mm")
+                            ' The cell already holds dd-MM-yy HH:mm text, so it is read day-first
+                            ' whatever the culture.
+                            If DateTime.TryParseExact(v, "dd-MM-yy HH:mm", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, dtTime) Then v = dtTime.ToString("dd-MM-yy HH:mm")
                         End If
                     End If
 
                     ' Columns from Gross onward are right-aligned by the Far alignment, and each
-                    ' one adds to its page total.
+                    ' one adds to its report total.
                     If i2 >= 7 Then
                         sf_grid = noWrapSf
                         If i2 = 7 Then tg += Val(v)

@@ -220,7 +220,7 @@ Public Class frmEditWeighment
                $"Gross: {oldGross} → {g}" & vbCrLf & _
                $"Tare: {oldTare} → {t}" & vbCrLf & _
                "ఈ మార్పు permanent గా save అవుతుంది.",
-               MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.Critical, "నిర్ధారించండి") <> MsgBoxResult.Yes Then Return
+               MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "నిర్ధారించండి") <> MsgBoxResult.Yes Then Return
 
         ' Recalculate all dependent values
         Dim calc = WeighmentService.Instance.CalculateWeights(g, t, d, _rate)

@@ -7,7 +7,7 @@ Public Class frmToast
 
         ' Places the toast 20 px in from the right and bottom edges of the primary screen's
         ' working area.
-        Me.Location = New Point(area.Width - Me.Width - 20, area.Height - Me.Height - 20)
+        Me.Location = New Point(area.Right - Me.Width - 20, area.Bottom - Me.Height - 20)
 
         ' Auto close after 4 seconds
         tmrClose.Interval = 4000

@@ -45,6 +45,8 @@ Public Class LoginTests
                    tmr.Stop()
                    Assert.True(changed)
                    Assert.Equal(0L, Ui.Scalar("SELECT must_change_password FROM users WHERE username='admin'"))
+                   ' Salted: hashing the same password again gives another hash.
+                   Assert.NotEqual(SecurityHelper.Instance.HashPassword("secret1"), Ui.Scalar("SELECT password FROM users WHERE username='admin'"))
                    Assert.Equal(1, SessionManager.UserId)
                    Assert.Equal(1, SessionManager.BranchId)
                    Assert.Equal("Acme Weighing", SessionManager.CompanyName)
@@ -58,6 +60,14 @@ Public Class LoginTests
                    Dim again As New frmLogin()
                    again.Show()
                    TryLogin(again, "admin", "secret1")
+                   Assert.NotNull(MainWindow())
+                   MainWindow().Close()
+
+                   ' A hash stored before salting, the plain SHA-256 digest of secret1, still logs in.
+                   DatabaseHelper.ExecuteNonQuery("UPDATE users SET password='5b11618c2e44027877d0cd0921ed166b9f176f50587fc91e7534dd2946db77d6'", Nothing)
+                   Dim legacy As New frmLogin()
+                   legacy.Show()
+                   TryLogin(legacy, "admin", "secret1")
                    Assert.NotNull(MainWindow())
                    MainWindow().Close()
                End Sub)

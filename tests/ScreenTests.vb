@@ -56,6 +56,56 @@ Public Class ScreenTests
                End Sub)
     End Sub
 
+    ''' <summary>True when the text, drawn as the report draws it, fills the inside of the cell.</summary>
+    Private Shared Function CellShows(page As Bitmap, text As String, font As Font, cell As Rectangle, align As StringAlignment) As Boolean
+        Using expected As New Bitmap(page.Width, page.Height), g = Graphics.FromImage(expected), fmt As New StringFormat() With {.Alignment = align}
+            g.Clear(Color.White)
+            g.DrawString(text, font, Brushes.Black, cell, fmt)
+            For x = cell.Left + 1 To cell.Right - 1
+                For y = cell.Top + 1 To cell.Bottom - 1
+                    If page.GetPixel(x, y) <> expected.GetPixel(x, y) Then Return False
+                Next
+            Next
+        End Using
+        Return True
+    End Function
+
+    <Fact>
+    Public Sub PrintedReportTotalsEveryPageAndKeepsDatesDayFirst()
+        Ui.Run(Sub()
+                   For i = 1 To 29
+                       Data.AddSlip(i.ToString("00"), "Ravi", "Sand", 10, 0)
+                   Next
+                   DatabaseHelper.ExecuteNonQuery("UPDATE weighments SET tare_time='2026-03-05 10:00:00'", Nothing)
+                   Dim rep As New UC_Reports()
+                   Dim frm = Data.Host(rep)
+                   Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+                   Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+                   Dim pages As New List(Of Bitmap)
+                   Try
+                       Dim args = New Object() {Nothing, Nothing, 0}
+                       Do
+                           Dim page As New Bitmap(1169, 827)
+                           pages.Add(page)
+                           Using g = Graphics.FromImage(page)
+                               g.Clear(Color.White)
+                               args(1) = New Printing.PrintPageEventArgs(g, New Rectangle(0, 0, 1169, 827), New Rectangle(0, 0, 1169, 827), Nothing)
+                               GetType(UC_Reports).GetMethod("PrintReportPage", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(rep, args)
+                           End Using
+                       Loop While CType(args(1), Printing.PrintPageEventArgs).HasMorePages
+                   Finally
+                       Threading.Thread.CurrentThread.CurrentCulture = culture
+                   End Try
+                   ' 28 rows fill the first page; the TOTAL row under the 29th sums all 29.
+                   Assert.Equal(2, pages.Count)
+                   Using regular As New Font("Segoe UI", 8, FontStyle.Regular), bold As New Font("Segoe UI", 8, FontStyle.Bold)
+                       Assert.True(CellShows(pages(0), "05-03-26 10:00", regular, New Rectangle(230, 162, 90, 18), StringAlignment.Near))
+                       Assert.True(CellShows(pages(1), $"{290:F2}", bold, New Rectangle(660, 180, 50, 22), StringAlignment.Far))
+                   End Using
+                   frm.Close()
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub ClosingADailyAccountSavesItsExpensesOnce()
         Ui.Run(Sub()
@@ -71,12 +121,14 @@ Public Class ScreenTests
                    Next
                    Dim grid = Ui.Field(Of DataGridView)(acc, "dgvExpenses")
                    grid.Focus()
-                   grid.CurrentCell = grid.Rows(1).Cells(0)
+                   ' Sorted by description, the first grid row is Diesel, the last one added.
+                   grid.Sort(grid.Columns(0), ComponentModel.ListSortDirection.Ascending)
+                   grid.CurrentCell = grid.Rows(0).Cells(0)
                    Ui.Key(grid, Keys.Delete)
-                   Assert.Equal({"Tea", "Diesel"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells(0).Value))
+                   Assert.Equal({"Stationery", "Tea"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells(0).Value))
                    Assert.Equal("2 entries", Ui.Field(Of Label)(acc, "lblGridCount").Text)
-                   Assert.Equal($"₹{200:N2}", Ui.Field(Of Label)(acc, "lblBalanceAmount").Text)
-                   Assert.Equal($"₹{200:N2}", Ui.Field(Of Label)(acc, "lblHBTotalVal").Text)
+                   Assert.Equal($"₹{235:N2}", Ui.Field(Of Label)(acc, "lblBalanceAmount").Text)
+                   Assert.Equal($"₹{235:N2}", Ui.Field(Of Label)(acc, "lblHBTotalVal").Text)
 
                    For attempt = 1 To 2
                        Ui.Field(Of TextBox)(acc, "txtHandoverTo").Text = "Suresh"
@@ -85,9 +137,9 @@ Public Class ScreenTests
                    Dim accounts = DatabaseHelper.ExecuteQuery("SELECT * FROM daily_accounts", Nothing)
                    Assert.Equal(1, accounts.Rows.Count)
                    Assert.Equal(500.0, accounts.Rows(0)("total_collected"))
-                   Assert.Equal(200.0, accounts.Rows(0)("handover_amount"))
+                   Assert.Equal(235.0, accounts.Rows(0)("handover_amount"))
                    Dim linked = DatabaseHelper.ExecuteQuery("SELECT account_id, description FROM account_expenses", Nothing)
-                   Assert.Equal({"Tea", "Diesel"}, linked.Rows.Cast(Of DataRow)().Select(Function(r) r("description")))
+                   Assert.Equal({"Tea", "Stationery"}, linked.Rows.Cast(Of DataRow)().Select(Function(r) r("description")))
                    Assert.All(linked.Rows.Cast(Of DataRow)(), Sub(r) Assert.Equal(accounts.Rows(0)("id"), r("account_id")))
                    frm.Close()
                End Sub)

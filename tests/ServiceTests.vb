@@ -37,7 +37,8 @@ Public Class ServiceTests
         Data.AddSlip("0003", "Sita", "Rice", 5000, 0, complete:=False)
         Dim today = DateTime.Now.ToString("yyyy-MM-dd")
         Try
-            Assert.False(Await DailyReportService.Instance.SendDailyReportAsync("2001-01-01"))
+            ' A day with no completed slips has nothing to send and counts as done.
+            Assert.True(Await DailyReportService.Instance.SendDailyReportAsync("2001-01-01"))
             Assert.Empty(Mails(outbox))
             Assert.True(Await DailyReportService.Instance.SendDailyReportAsync(today))
             Dim mail = File.ReadAllText(Path.Combine(Mails(outbox).Single(), "message.txt"))
@@ -46,14 +47,23 @@ Public Class ServiceTests
             Assert.Contains($"{13800:F0} KG", mail)
             Assert.Contains($"₹{450:F0}", mail)
 
-            If DateTime.Now.Second > 55 Then Threading.Thread.Sleep(6000)
+            If DateTime.Now.Second > 45 Then Threading.Thread.Sleep(16000)
             DatabaseHelper.SaveSetting("DailyReport_Enabled", "True")
             DatabaseHelper.SaveSetting("DailyReport_Time", DateTime.Now.ToString("HH:mm"))
+            ' With the mail API down, today's failure waits behind an older failed day.
+            Dim url = DatabaseHelper.GetSetting("Email_API_URL", "")
+            DatabaseHelper.SaveSetting("Email_API_URL", "http://127.0.0.1:9/v3/mail/send")
+            DatabaseHelper.ExecuteNonQuery("UPDATE weighments SET weigh_date='2001-01-02' WHERE slip_number='0002'", Nothing)
+            DatabaseHelper.SaveSetting("DailyReport_PendingDate", "2001-01-02")
             DailyReportService.Instance.CheckAndSendReport()
-            Assert.True(Ui.WaitFor(Function() DatabaseHelper.GetSetting("DailyReport_LastSent", "") = today))
+            Assert.True(Ui.WaitFor(Function() DatabaseHelper.GetSetting("DailyReport_PendingDate", "") = "2001-01-02," & today))
+            DatabaseHelper.SaveSetting("Email_API_URL", url)
+            DailyReportService.Instance.CheckAndSendReport()
+            Assert.True(Ui.WaitFor(Function() DatabaseHelper.GetSetting("DailyReport_LastSent", "") = today AndAlso
+                                              DatabaseHelper.GetSetting("DailyReport_PendingDate", "") = today))
             DailyReportService.Instance.CheckAndSendReport()
             Threading.Thread.Sleep(500)
-            Assert.Equal(2, Mails(outbox).Length)
+            Assert.Equal(3, Mails(outbox).Length)
         Finally
             stub.Stop()
         End Try
