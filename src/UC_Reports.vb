@@ -237,8 +237,8 @@ Public Class UC_Reports
         Dim sf As New StringFormat()
         sf.Alignment = StringAlignment.Center
 
-        Dim noWrapSf As New StringFormat()
-        noWrapSf.Alignment = StringAlignment.Far
+        Dim rightAlignSf As New StringFormat()
+        rightAlignSf.Alignment = StringAlignment.Far
 
         ' Column widths
         Dim cols() As String = {"Sr.", "Ticket No", "Vehicle", "2nd Wt Date", "Party Name", "Sub-Party", "Material", "Gross", "Tare", "Net", "Deduct", "Final", "Rate", "Amount", "Charges"}
@@ -255,48 +255,48 @@ Public Class UC_Reports
 
         Try
             ' Logo & Company Name
-            Dim cl As String = DatabaseHelper.GetCompanyLogoPath()
-            If System.IO.File.Exists(cl) Then
+            Dim logoPath As String = DatabaseHelper.GetCompanyLogoPath()
+            If System.IO.File.Exists(logoPath) Then
                 Try
                     ' Using releases the image file after drawing. The empty Catch lets the rest
                     ' of the page print when the logo cannot be loaded.
-                    Using img = Image.FromFile(cl)
+                    Using img = Image.FromFile(logoPath)
                         g.DrawImage(img, lm, y, 60, 60)
                     End Using
                 Catch : End Try
             End If
 
             ' When no Company_Name setting is found, the session's company name is used.
-            Dim cn As String = DatabaseHelper.GetSetting("Company_Name", SessionManager.CompanyName)
-            Dim ca As String = DatabaseHelper.GetSetting("Company_Address", "")
-            Dim cp As String = DatabaseHelper.GetSetting("Company_Phone", "")
+            Dim companyName As String = DatabaseHelper.GetSetting("Company_Name", SessionManager.CompanyName)
+            Dim companyAddress As String = DatabaseHelper.GetSetting("Company_Address", "")
+            Dim companyPhone As String = DatabaseHelper.GetSetting("Company_Phone", "")
 
-            g.DrawString(cn, boldHeaderFont, Brushes.Black, New RectangleF(lm, y, pw, 40), sf)
+            g.DrawString(companyName, boldHeaderFont, Brushes.Black, New RectangleF(lm, y, pw, 40), sf)
             y += 35
 
             ' Address (Centered below name)
-            If Not String.IsNullOrEmpty(ca) Then
-                g.DrawString(ca, regFont, Brushes.Black, New RectangleF(lm, y, pw, 18), sf)
+            If Not String.IsNullOrEmpty(companyAddress) Then
+                g.DrawString(companyAddress, regFont, Brushes.Black, New RectangleF(lm, y, pw, 18), sf)
             End If
             ' y moves on even when the address is empty, so everything below stays in the same
             ' place.
             y += 15
 
             ' Phone
-            If Not String.IsNullOrEmpty(cp) Then
-                g.DrawString("Phone: " & cp, regFont, Brushes.Black, New RectangleF(lm, y, pw, 18), sf)
+            If Not String.IsNullOrEmpty(companyPhone) Then
+                g.DrawString("Phone: " & companyPhone, regFont, Brushes.Black, New RectangleF(lm, y, pw, 18), sf)
             End If
             y += 35
 
             ' Report Type Subtitles (Centered)
             Dim titleStr As String = ""
-            Dim bp = Not String.IsNullOrEmpty(cmbParty.Text)
-            Dim bm = Not String.IsNullOrEmpty(cmbMaterial.Text)
-            If bp And bm Then
+            Dim byParty = Not String.IsNullOrEmpty(cmbParty.Text)
+            Dim byMaterial = Not String.IsNullOrEmpty(cmbMaterial.Text)
+            If byParty And byMaterial Then
                 titleStr = "Party & Material Wise Report"
-            ElseIf bp Then
+            ElseIf byParty Then
                 titleStr = "Party Wise Report"
-            ElseIf bm Then
+            ElseIf byMaterial Then
                 titleStr = "Material Wise Report"
             Else
                 titleStr = "Weighment Report (" & dtpFrom.Value.ToString("dd-MM-yyyy") & " to " & dtpTo.Value.ToString("dd-MM-yyyy") & ")"
@@ -324,13 +324,13 @@ Public Class UC_Reports
                 Dim row As DataGridViewRow = dgvReports.Rows(rowIdx)
                 g.DrawRectangle(Pens.Black, lm, y, tw, 18)
                 cx = lm
-                For i2 = 0 To cols.Length - 1
+                For i = 0 To cols.Length - 1
                     Dim v As String = ""
-                    Dim sf_grid As StringFormat = Nothing
+                    Dim cellFormat As StringFormat = Nothing
 
-                    If row.Cells.Count > i2 AndAlso row.Cells(i2).Value IsNot Nothing Then
-                        v = row.Cells(i2).Value.ToString()
-                        If i2 = 3 Then ' 2nd Wt Date
+                    If row.Cells.Count > i AndAlso row.Cells(i).Value IsNot Nothing Then
+                        v = row.Cells(i).Value.ToString()
+                        If i = 3 Then ' 2nd Wt Date
                             Dim dtTime As DateTime
                             ' The cell already holds dd-MM-yy HH:mm text, so it is read day-first
                             ' whatever the culture.
@@ -340,22 +340,22 @@ Public Class UC_Reports
 
                     ' Columns from Gross onward are right-aligned by the Far alignment, and each
                     ' one adds to its report total.
-                    If i2 >= 7 Then
-                        sf_grid = noWrapSf
-                        If i2 = 7 Then tg += Val(v)
-                        If i2 = 8 Then tt += Val(v)
-                        If i2 = 9 Then tn += Val(v)
-                        If i2 = 10 Then td += Val(v)
-                        If i2 = 11 Then tf += Val(v)
-                        If i2 = 12 Then tr += Val(v)
-                        If i2 = 13 Then tamt += Val(v)
-                        If i2 = 14 Then tch += Val(v)
+                    If i >= 7 Then
+                        cellFormat = rightAlignSf
+                        If i = 7 Then tg += Val(v)
+                        If i = 8 Then tt += Val(v)
+                        If i = 9 Then tn += Val(v)
+                        If i = 10 Then td += Val(v)
+                        If i = 11 Then tf += Val(v)
+                        If i = 12 Then tr += Val(v)
+                        If i = 13 Then tamt += Val(v)
+                        If i = 14 Then tch += Val(v)
                     End If
 
-                    Dim r_cell = New RectangleF(cx, y, colW(i2), 18)
-                    g.DrawString(v, regFont, Brushes.Black, r_cell, If(sf_grid, New StringFormat() With {.Alignment = StringAlignment.Near}))
-                    g.DrawLine(Pens.Black, cx + colW(i2), y, cx + colW(i2), y + 18)
-                    cx += colW(i2)
+                    Dim cellRect = New RectangleF(cx, y, colW(i), 18)
+                    g.DrawString(v, regFont, Brushes.Black, cellRect, If(cellFormat, New StringFormat() With {.Alignment = StringAlignment.Near}))
+                    g.DrawLine(Pens.Black, cx + colW(i), y, cx + colW(i), y + 18)
+                    cx += colW(i)
                 Next
                 y += 18
                 ' The index moves past the row just drawn before the page check, so the next page
@@ -371,24 +371,23 @@ Public Class UC_Reports
                 cx = lm
                 ' Columns 0 to 5 get only their dividers. TOTAL goes in the Material column (6),
                 ' and the sums line up with columns 7 to 14.
-                For i5 = 0 To 5
-                    g.DrawLine(Pens.Black, cx + colW(i5), y, cx + colW(i5), y + 22)
-                    cx += colW(i5)
+                For i = 0 To 5
+                    g.DrawLine(Pens.Black, cx + colW(i), y, cx + colW(i), y + 22)
+                    cx += colW(i)
                 Next
-                Dim rt = New RectangleF(cx, y, colW(6), 22)
-                g.DrawString("TOTAL", bodyBoldFont, Brushes.Black, rt, noWrapSf)
+                Dim totalRect = New RectangleF(cx, y, colW(6), 22)
+                g.DrawString("TOTAL", bodyBoldFont, Brushes.Black, totalRect, rightAlignSf)
                 g.DrawLine(Pens.Black, cx + colW(6), y, cx + colW(6), y + 22)
                 cx += colW(6)
 
                 ' The order must match columns 7 to 14: Gross, Tare, Net, Deduct, Final, Rate,
                 ' Amount, Charges.
-                Dim tl() As Double = {tg, tt, tn, td, tf, tr, tamt, tch}
-                For i6 = 7 To 14
-                    Dim ti = i6 - 7
-                    Dim r6 = New RectangleF(cx, y, colW(i6), 22)
-                    g.DrawString(tl(ti).ToString("F2"), bodyBoldFont, Brushes.Black, r6, noWrapSf)
-                    g.DrawLine(Pens.Black, cx + colW(i6), y, cx + colW(i6), y + 22)
-                    cx += colW(i6)
+                Dim totals() As Double = {tg, tt, tn, td, tf, tr, tamt, tch}
+                For i = 7 To 14
+                    Dim cellRect = New RectangleF(cx, y, colW(i), 22)
+                    g.DrawString(totals(i - 7).ToString("F2"), bodyBoldFont, Brushes.Black, cellRect, rightAlignSf)
+                    g.DrawLine(Pens.Black, cx + colW(i), y, cx + colW(i), y + 22)
+                    cx += colW(i)
                 Next
                 y += 22
             End If
@@ -397,14 +396,14 @@ Public Class UC_Reports
             y = 750 ' Move near bottom
             g.DrawLine(Pens.Black, lm, y, lm + tw, y)
             y += 10
-            Dim fs = "*This is computer generated report | Powered by Example Software House, +91 98765 43210 | copyrights @ WeighDATA - 2026"
-            g.DrawString(fs, footerFont, Brushes.Gray, New RectangleF(lm, y, tw, 20), sf)
+            Dim footerText = "*This is computer generated report | Powered by Example Software House, +91 98765 43210 | copyrights @ WeighDATA - 2026"
+            g.DrawString(footerText, footerFont, Brushes.Gray, New RectangleF(lm, y, tw, 20), sf)
 
         Finally
             ' A Return for a page break runs this Finally block too, so the fonts created for
             ' every page are always released.
             boldHeaderFont.Dispose() : boldFont.Dispose() : regFont.Dispose() : bodyBoldFont.Dispose() : footerFont.Dispose()
-            sf.Dispose() : noWrapSf.Dispose()
+            sf.Dispose() : rightAlignSf.Dispose()
         End Try
     End Sub
 
