@@ -178,7 +178,7 @@ Public Class UC_Dashboard
         leftInnerSplit.Panel2.BackColor = Color.White
 
         ' ── Top-Left: Top 5 Customers ──
-        Dim pnlTopCust As New Label With {
+        Dim lblTopCustTitle As New Label With {
             .Text = "🏆 Top 5 Customers (by Net Weight)",
             .Font = New Font("Segoe UI", 10, FontStyle.Bold),
             .Dock = DockStyle.Top, .Height = 32,
@@ -204,10 +204,10 @@ Public Class UC_Dashboard
         leftInnerSplit.Panel1.Controls.Add(dgvTopCustomers)
         ' The header is added after the Fill grid, so it docks first and takes the top strip; the
         ' grid fills what is left.
-        leftInnerSplit.Panel1.Controls.Add(pnlTopCust)
+        leftInnerSplit.Panel1.Controls.Add(lblTopCustTitle)
 
         ' ── Bottom-Left: Top 5 Materials ──
-        Dim pnlTopMatW As New Label With {
+        Dim lblTopMatTitle As New Label With {
             .Text = "📊 Top 5 Materials (by Net Weight)",
             .Font = New Font("Segoe UI", 10, FontStyle.Bold),
             .Dock = DockStyle.Top, .Height = 32,
@@ -233,7 +233,7 @@ Public Class UC_Dashboard
 
         leftInnerSplit.Panel2.Controls.Add(barChartMaterials)
         ' Same order as the customers panel: the Fill chart first, then the Top header.
-        leftInnerSplit.Panel2.Controls.Add(pnlTopMatW)
+        leftInnerSplit.Panel2.Controls.Add(lblTopMatTitle)
 
         outerSplit.Panel1.Controls.Add(leftInnerSplit)
 
@@ -271,7 +271,7 @@ Public Class UC_Dashboard
         pnlSync.Controls.AddRange({lblSyncHead, lblSyncUp, lblSyncPen})
         rightInnerSplit.Panel1.Controls.Add(pnlSync)
 
-        Dim pnlRevTitle As New Label With {
+        Dim lblRevTitle As New Label With {
         .Text = "💰 Material-wise Revenue",
         .Font = New Font("Segoe UI", 10, FontStyle.Bold),
         .Dock = DockStyle.Top,
@@ -294,7 +294,7 @@ Public Class UC_Dashboard
         sR.Legend = "RevLegend"
         rightInnerSplit.Panel2.Controls.Add(ChartRevenue)
         ' Same order as the other panels: the Fill chart first, then the Top header.
-        rightInnerSplit.Panel2.Controls.Add(pnlRevTitle)
+        rightInnerSplit.Panel2.Controls.Add(lblRevTitle)
 
         outerSplit.Panel2.Controls.Add(rightInnerSplit)
 
@@ -357,17 +357,12 @@ Public Class UC_Dashboard
             Cursor = Cursors.WaitCursor
 
             ' ── Background threads: pure fetch, NO UI touch ──
-            Dim statsData As DashboardStats = Nothing
-            Dim topCust As DataTable = Nothing
-            Dim topMatW As DataTable = Nothing
-            Dim matRev As DataTable = Nothing
-
             ' The four fetches run one after another, not in parallel: each Task.Run starts only
             ' when the previous Await has finished.
-            statsData = Await Task.Run(Function() GetDashboardStats())
-            topCust = Await Task.Run(Function() GetTopCustomers())
-            topMatW = Await Task.Run(Function() GetTopMaterialsByWeight())
-            matRev = Await Task.Run(Function() GetMaterialRevenue())
+            Dim statsData As DashboardStats = Await Task.Run(Function() GetDashboardStats())
+            Dim topCust As DataTable = Await Task.Run(Function() GetTopCustomers())
+            Dim topMatW As DataTable = Await Task.Run(Function() GetTopMaterialsByWeight())
+            Dim matRev As DataTable = Await Task.Run(Function() GetMaterialRevenue())
 
             ' ── UI thread: apply all data at once ──
             If Me.IsHandleCreated Then

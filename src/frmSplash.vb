@@ -177,7 +177,7 @@ Public Class frmSplash
     End Sub
 
     Private Sub UpdateParticles()
-        Dim toRemove As New List(Of Particle)
+        Dim nextParticles As New List(Of Particle)
         For Each p In _particles
             Dim np = p
             np.Y += p.SpeedY
@@ -197,9 +197,9 @@ Public Class frmSplash
                 }
             End If
             ' Every particle, moved or respawned, goes into the next frame's list.
-            toRemove.Add(np)
+            nextParticles.Add(np)
         Next
-        _particles = toRemove
+        _particles = nextParticles
     End Sub
 
     ''' <summary>
