@@ -155,7 +155,6 @@ Public Class DailyReportService
             ' reportDate = "2026-04-02" e.g. today
 
             Dim branchId As Integer = SessionManager.BranchId
-            Dim compId As Integer = SessionManager.CompanyId
 
             ' ── Summary ──────────────────────────────────────
             Dim sumTable = DatabaseHelper.ExecuteQuery(

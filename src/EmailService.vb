@@ -123,7 +123,6 @@ Public Class EmailService
             If response.IsSuccessStatusCode Then
                 Return True
             Else
-                Dim errorDetails = Await response.Content.ReadAsStringAsync()
                 Return False
             End If
 

@@ -224,7 +224,6 @@ Public Class frmEditWeighment
 
         ' Recalculate all dependent values
         Dim calc = WeighmentService.Instance.CalculateWeights(g, t, d, _rate)
-        Dim total = calc.TotalAmount
 
         ' Update the weighments table (admin edit)
         Dim rows = DatabaseHelper.ExecuteNonQuery(
@@ -233,7 +232,7 @@ Public Class frmEditWeighment
             "WHERE slip_number=@sn AND branch_id=@bid",
             New Dictionary(Of String, Object) From {
                 {"@g", g}, {"@t", t}, {"@d", d}, {"@n", calc.NetWeight}, {"@f", calc.FinalWeight},
-                {"@nb", bags}, {"@bw", bw}, {"@amt", total}, {"@sn", oldSlip}, {"@bid", SessionManager.BranchId}})
+                {"@nb", bags}, {"@bw", bw}, {"@amt", calc.TotalAmount}, {"@sn", oldSlip}, {"@bid", SessionManager.BranchId}})
 
         ' The log and toast happen only when at least one row changed. On zero rows the form stays
         ' open with the entered values so the user can retry.

@@ -102,7 +102,7 @@ Public Class frmManualWeight
         ' itself.
         txtLoadingTime.Text = "20"
 
-        ' ✅ Both txtLoadingTime & dtp1stTime CHANGED — use CalculateSecondTime:
+        ' A change to the loading minutes recalculates the second date and time.
         AddHandler txtLoadingTime.TextChanged, AddressOf CalculateSecondTime
         ' A change to either part of the first date and time recalculates the second date and
         ' time.
